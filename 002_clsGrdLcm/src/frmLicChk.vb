@@ -146,7 +146,7 @@ Public Class frmLicChk
         dgItems.EditMode = DataGridViewEditMode.EditOnKeystroke
     End Sub
 
-    Private Sub dgItems_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles dgItems.CellValidated
+    Private Sub dgItems_CellValidated(sender As Object, e As DataGridViewCellEventArgs) Handles dgItems.CellValidated, dgItems.CellEndEdit
         Try
             If dgItems.Columns(e.ColumnIndex).Name = "hdrChecked" Then
                 ' Ticking Checked fills in today's date unless a date was already typed; unticking
@@ -599,7 +599,7 @@ Public Class frmLicChk
         Dim respData As Byte() = Nothing
         Dim dataStream As Stream = Nothing
         Try
-            Dim WebUrl As String = "https://api.onegov.nsw.gov.au/securityregister/v1/multisearch"
+            Dim WebUrl As String = My.Settings.apiUrl & "/securityregister/v1/multisearch"
             ServicePointManager.Expect100Continue = True
             ' ServicePointManager settings are process-wide, so they also apply to every later
             ' request in the program.
@@ -671,7 +671,7 @@ Public Class frmLicChk
         Dim AuthKey As String = Nothing
         Dim dataStream As Stream = Nothing
         Try
-            Dim sURL As String = "https://api.onegov.nsw.gov.au/oauth/client_credential/accesstoken?"
+            Dim sURL As String = My.Settings.apiUrl & "/oauth/client_credential/accesstoken?"
             Dim sContent As String = "grant_type=client_credentials"
 
             Dim WebUrl As String = sURL & sContent
@@ -712,7 +712,7 @@ Public Class frmLicChk
         Dim dataStream As Stream = Nothing
         Try
 
-            Const WebUrl = "https://api.onegov.nsw.gov.au/securityregister/v1/verify"
+            Dim WebUrl As String = My.Settings.apiUrl & "/securityregister/v1/verify"
             ServicePointManager.Expect100Continue = True
             ServicePointManager.SecurityProtocol = SecurityProtocolType.Tls12
 
