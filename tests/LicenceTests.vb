@@ -19,11 +19,17 @@ Public Class LicenceTests
                      "(1, 4, '100004', '01/Jan/2027'), (2, 5, '100005', '01/Jan/2027'), (1, 6, '', '01/Jan/2027'), (1, 7, '100099', '01/Jan/2027')")
     End Function
 
-    ''' <summary>The stand-in of the register, on the port of apiUrl in example/App.config.</summary>
+    ''' <summary>
+    ''' The stand-in of the register, on the port of apiUrl in the tests' config (example/App.config).
+    ''' Mono reads a library's settings from the config of the program that started, and the test
+    ''' runner's domain has none, so the tests' apiUrl is handed to the part's settings here.
+    ''' </summary>
     Private Function StartRegister(ByVal strBasicKey As String) As Process
+        Dim strUrl As String = CType(Configuration.ConfigurationManager.GetSection("applicationSettings/clsGrdLcm.My.MySettings"), Configuration.ClientSettingsSection).Settings.Get("apiUrl").Value.ValueXml.InnerText
+        CType(GetType(clsGrdLcm.clsLcCk).Assembly.GetType("clsGrdLcm.My.MySettings").GetField("Default", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), Configuration.ApplicationSettingsBase)("apiUrl") = strUrl
         Dim strFile As String = IO.Path.GetTempFileName()
         IO.File.WriteAllLines(strFile, {"100001,Alan Bell,30/06/2028,Current", "100002,Beth Cole,31/03/2026,Expired"})
-        Dim p As Process = Process.Start(New ProcessStartInfo("mono", IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LicRegister.exe") & " 8731 " & strFile & " test-api-key " & strBasicKey) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        Dim p As Process = Process.Start(New ProcessStartInfo("mono", IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LicRegister.exe") & " " & New Uri(strUrl).Port & " " & strFile & " test-api-key " & strBasicKey) With {.UseShellExecute = False, .RedirectStandardOutput = True})
         p.StandardOutput.ReadLine()
         Return p
     End Function
@@ -143,5 +149,93 @@ Public Class LicenceTests
         Assert.Equal({"Alan Bell|01/05/2026,Beth Cole|,Fay Gold|,Gus Hill| at 2,6", "Alan Bell|01/05/2026,Beth Cole|,Fay Gold|1234,Gus Hill| at 2,6",
                       "Alan Bell|01/05/2026,Beth Cole|,Fay Gold|,Gus Hill|"}, seen)
         Assert.Equal({"0"}, Rows(strFile, "SELECT COUNT(*) FROM Employees WHERE SLchkDate IS NOT NULL AND EmployeeID <> 2 AND EmployeeID <> 3"))
+    End Sub
+
+    ''' <summary>Ticks the guards as a user does, and presses Check.</summary>
+    Private Function Check(ByVal ParamArray strNames() As String) As Tuple(Of String, Action(Of Form))
+        Return OnWindow(strLic, Sub(f)
+                                    For Each strName In strNames
+                                        Edit(f, strName, 0, True)
+                                    Next
+                                    Ctl(Of Button)(f, "btnValid").PerformClick()
+                                End Sub)
+    End Function
+
+    ''' <summary>Each guard's check and licence expiry, then the stored token and its expiry.</summary>
+    Private Function Saved(ByVal strFile As String) As String()
+        Return Rows(strFile, "SELECT e.EmployeeID, e.isSLChkd, e.SLchkDate, g.licExp FROM Employees e, grdLics g WHERE e.EmployeeID = g.licGuardID ORDER BY 1").
+            Concat(Rows(strFile, "SELECT encAuth, encExp FROM Settings")).ToArray
+    End Function
+
+    <Theory>
+    <InlineData("Alan Bell;Beth Cole;Gus Hill", "|0")>
+    <InlineData("Alan Bell,Beth Cole,Fay Gold,Gus Hill", "Unknown|2")>
+    Public Sub ChecksLicencesWithTheRegister(ByVal strChecks As String, ByVal strFay As String)
+        Dim strFile As String = LicDb()
+        Dim strBefore() As String = Saved(strFile)
+        Dim strShown As String = ""
+        Dim steps As New List(Of Tuple(Of String, Action(Of Form)))
+        For Each strGroup In strChecks.Split(";"c)
+            steps.AddRange({Check(strGroup.Split(","c)), Answer("Continue?", "Yes"), Answer("Update Successful", "OK")})
+        Next
+        steps.Add(OnWindow(strLic, Sub(f)
+                                       strShown = Shown(f, 4, 7, 9)
+                                       f.Close()
+                                   End Sub))
+        Dim reg As Process = StartRegister("dGVzdDprZXk=")
+        Try
+            Drive(Sub() clsGrdLcm.clsLcCk.ChkLic(ConStr(strFile)), steps.ToArray)
+        Finally
+            reg.Kill()
+        End Try
+
+        Assert.Equal("Alan Bell|30/06/2028|Current|1,Beth Cole|31/03/2026|Expired|5,Fay Gold|01/01/2027|" & strFay & ",Gus Hill|01/01/2027|Not Found|5", strShown)
+        Dim strAfter() As String = Saved(strFile)
+        Assert.Equal("1|True|" & Format(Today, "dd/MM/yyyy") & "|" & Format(#6/30/2028#, "dd/MMM/yyyy"), strAfter(0))
+        Assert.Equal(strBefore.Skip(1).Take(6), strAfter.Skip(1).Take(6))
+        Dim strToken() As String = strAfter(7).Split("|"c)
+        Assert.Equal(32, strToken(0).Length)
+        Assert.InRange(CDate(strToken(1)), Now.AddHours(11.9), Now.AddHours(12))
+    End Sub
+
+    <Fact>
+    Public Sub CheckRefusesAndReportsFailuresWithoutSaving()
+        Dim strFile As String = LicDb()
+        Dim strBefore() As String = Saved(strFile)
+        Dim seen As New List(Of String)
+        Dim reg As Process = StartRegister("d3Jvbmc6a2V5")
+        Try
+            Drive(Sub() clsGrdLcm.clsLcCk.ChkLic(ConStr(strFile)),
+                  Check(), Answer("Warning", "OK"),
+                  Check("Alan Bell"), Answer("Continue?", "Yes"), Answer("Error", "OK"),
+                  OnWindow(strLic, Sub(f)
+                                       reg.Kill()
+                                       reg.WaitForExit()
+                                       Ctl(Of Button)(f, "btnValid").PerformClick()
+                                   End Sub), Answer("Continue?", "Yes"), Answer("Error", "OK"),
+                  OnWindow(strLic, Sub(f) f.Close()))
+            seen.AddRange(Messages.Where(Function(m) Not m.StartsWith("Are you sure")))
+
+            Exec(strFile, "UPDATE Settings SET apiKey = ''")
+            reg = StartRegister("dGVzdDprZXk=")
+            Drive(Sub() clsGrdLcm.clsLcCk.ChkLic(ConStr(strFile)),
+                  Check("Alan Bell"), Answer("Warning", "OK"), OnWindow(strLic, Sub(f) f.Close()))
+            seen.AddRange(Messages)
+        Finally
+            reg.Kill()
+        End Try
+        Assert.Equal(strBefore, Saved(strFile))
+
+        Exec(strFile, "UPDATE Settings SET apiKey = 'test-api-key', encExp = strftime('%d/%m/%Y %H:%M:%S', 'now', 'localtime', '+1 hours')")
+        Drive(Sub() clsGrdLcm.clsLcCk.ChkLic(ConStr(strFile)),
+              Check("Alan Bell"), Answer("Continue?", "Yes"), Answer("Error", "OK"), OnWindow(strLic, Sub(f) f.Close()))
+        seen.Add(Messages(1))
+        Assert.Equal(strBefore.Take(7), Saved(strFile).Take(7))
+
+        Assert.Equal({"Select one or more guards then try again!",
+                      "Obtaining a validation key was rejected, check your consumer and encoded keys then try again!",
+                      "An error has occurred while attempting to obtain a validation key, try again later!",
+                      "Could not find the appropriate settings to perform an auto licence check." & vbNewLine & "You must obtain the required information to perform an auto licnece check!",
+                      "Could not connect to verify the selected licences, try again later!"}, seen)
     End Sub
 End Class
