@@ -127,7 +127,7 @@ Public Class LicenceTests
         Dim strFile As String = LicDb()
         Dim seen As New List(Of String)
         Dim update = OnWindow(strLic, Click("btnOK"))
-        Dim record = Function(strName As String) OnWindow(strLic, Sub(f) seen.Add(Shown(f, 6) & " at " & Grid(f).CurrentCell.RowIndex & "," & Grid(f).CurrentCell.ColumnIndex))
+        Dim record = OnWindow(strLic, Sub(f) seen.Add(Shown(f, 6) & " at " & Grid(f).CurrentCell.RowIndex & "," & Grid(f).CurrentCell.ColumnIndex))
         Drive(Sub() clsGrdLcm.clsLcCk.ChkLic(ConStr(strFile)),
               update, Answer("Update Warning", "OK"),
               OnWindow(strLic, Sub(f)
@@ -137,9 +137,9 @@ Public Class LicenceTests
                                    Edit(f, "Fay Gold", 6, "")
                                    f.Controls.Find("btnOK", True)(0).Select()
                                End Sub),
-              update, Answer("Update Error", "OK"), record(""),
+              update, Answer("Update Error", "OK"), record,
               OnWindow(strLic, Sub(f) Edit(f, "Fay Gold", 6, "1234")),
-              update, Answer("Update Error", "OK"), record(""),
+              update, Answer("Update Error", "OK"), record,
               OnWindow(strLic, Sub(f)
                                    Edit(f, "Fay Gold", 5, False)
                                    seen.Add(Shown(f, 6))
