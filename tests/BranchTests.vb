@@ -3,14 +3,27 @@ Imports Xunit
 Public Class BranchTests
     Private Const strCaption As String = "Changing Branch Number"
 
-    ''' <summary>A row of branch 1 and one of branch 3 in every table with a bchID, bar Company and clntBranch.</summary>
+    ''' <summary>A row of branch 1 and one of branch 3 in every table of BranchTables.</summary>
     Private Function BranchDb() As String
         Dim strFile As String = NewDb("INSERT INTO Company VALUES (1)", "INSERT INTO clntBranch VALUES (2)")
-        For Each strTable In Rows(strFile, "SELECT m.name FROM sqlite_master m, pragma_table_info(m.name) p WHERE p.name = 'bchID' AND m.name NOT IN ('Company', 'clntBranch')")
+        For Each strTable In BranchTables(strFile)
             Exec(strFile, "INSERT INTO " & strTable & " (bchID) VALUES (1), (3)")
         Next
         Exec(strFile, "UPDATE ProdTrans SET bchID2 = 4 - bchID")
         Return strFile
+    End Function
+
+    ''' <summary>Every table with a bchID, bar Company and clntBranch.</summary>
+    Private Function BranchTables(ByVal strFile As String) As String()
+        Return Rows(strFile, "SELECT m.name FROM sqlite_master m, pragma_table_info(m.name) p WHERE p.name = 'bchID' AND m.name NOT IN ('Company', 'clntBranch')")
+    End Function
+
+    ''' <summary>Types the new branch number and presses Change.</summary>
+    Private Function Entry(ByVal strNew As String) As Tuple(Of String, Action(Of Form))
+        Return OnWindow(strCaption, Sub(f)
+                                        Ctl(Of TextBox)(f, "txtBranch").Text = strNew
+                                        Ctl(Of Button)(f, "btnOK").PerformClick()
+                                    End Sub)
     End Function
 
     Private Function Branches(ByVal strFile As String, ByVal strTable As String) As String
@@ -24,17 +37,13 @@ Public Class BranchTests
         Dim strFile As String = BranchDb()
         Dim boChanged As Boolean
         Drive(Sub() boChanged = clsClntBch.clsBch.ChgBranch(ConStr(strFile), 1, boSec),
-              OnWindow(strCaption, Sub(f)
-                                       Ctl(Of TextBox)(f, "txtBranch").Text = "5"
-                                       Ctl(Of Button)(f, "btnOK").PerformClick()
-                                   End Sub),
-              Answer("Continue?", "Yes"), Answer("Successful", "OK"))
+              Entry("5"), Answer("Continue?", "Yes"), Answer("Successful", "OK"))
 
         Assert.True(boChanged)
         Assert.Equal(strDone, Messages(1))
         Assert.Equal("5", Branches(strFile, "Company"))
         Assert.Equal("2", Branches(strFile, "clntBranch"))
-        For Each strTable In Rows(strFile, "SELECT m.name FROM sqlite_master m, pragma_table_info(m.name) p WHERE p.name = 'bchID' AND m.name NOT IN ('Company', 'clntBranch')")
+        For Each strTable In BranchTables(strFile)
             Assert.Equal(If(strLeft.Contains(strTable), "1,3", "5,3"), Branches(strFile, strTable))
         Next
         Assert.Equal(If(boSec, "3,1", "3,5"), String.Join(",", Rows(strFile, "SELECT bchID2 FROM ProdTrans ORDER BY rowid")))
@@ -47,10 +56,6 @@ Public Class BranchTests
         Dim strFile As String = BranchDb()
         Dim boChanged As Boolean = True
         Dim typed As New List(Of Boolean)
-        Dim entry = Function(strNew As String) OnWindow(strCaption, Sub(f)
-                                                                        Ctl(Of TextBox)(f, "txtBranch").Text = strNew
-                                                                        Ctl(Of Button)(f, "btnOK").PerformClick()
-                                                                    End Sub)
         Drive(Sub() boChanged = clsClntBch.clsBch.ChgBranch(ConStr(strFile), 1, boSec),
               entry("0"), Answer("Update Error", "OK"),
               entry("1"), Answer("Update Error", "OK"),

@@ -135,7 +135,6 @@ Public Class LicenceTests
                                    Edit(f, "Alan Bell", 6, "01052026")
                                    Edit(f, "Fay Gold", 5, True)
                                    Edit(f, "Fay Gold", 6, "")
-                                   f.Controls.Find("btnOK", True)(0).Select()
                                End Sub),
               update, Answer("Update Error", "OK"), record,
               OnWindow(strLic, Sub(f) Edit(f, "Fay Gold", 6, "1234")),
