@@ -54,13 +54,16 @@ Public Class BranchTests
     <InlineData(True)>
     Public Sub RefusesBadNumbersAndChangesNothing(ByVal boSec As Boolean)
         Dim strFile As String = BranchDb()
+        Exec(strFile, "DROP TABLE tSheet")
         Dim boChanged As Boolean = True
         Dim typed As New List(Of Boolean)
         Drive(Sub() boChanged = clsClntBch.clsBch.ChgBranch(ConStr(strFile), 1, boSec),
               entry("0"), Answer("Update Error", "OK"),
+              Entry("1 2"), Answer("Update Error", "OK"),
               entry("1"), Answer("Update Error", "OK"),
               entry("2"), Answer("Update Error", "OK"),
               entry("5"), Answer("Continue?", "No"),
+              Entry("5"), Answer("Continue?", "Yes"), Answer("Error", "OK"),
               OnWindow(strCaption, Sub(f)
                                        For Each c In "a7 "
                                            Dim e As New KeyPressEventArgs(c)
@@ -71,9 +74,10 @@ Public Class BranchTests
                                    End Sub))
 
         Assert.False(boChanged)
-        Assert.Equal({"Enter the branch number then try again!", "Enter new branch number then try again!",
+        Assert.Equal({"Enter the branch number then try again!", "Enter the branch number then try again!", "Enter new branch number then try again!",
                       "The branch number has been used for another branch, try again",
-                      "Are you sure you want to change the current branch number?"}, Messages)
+                      "Are you sure you want to change the current branch number?", "Are you sure you want to change the current branch number?"}, Messages.Take(6))
+        Assert.EndsWith("no such table: tSheet", Messages(6))
         Assert.Equal({False, True, True}, typed)
         Assert.Equal("1", Branches(strFile, "Company"))
         Assert.Equal("1,3", Branches(strFile, "Expenses"))

@@ -31,10 +31,12 @@ Public Class frmBchC
     Private Sub btnOK_Click(sender As Object, e As EventArgs) Handles btnOK.Click
         Dim myReader As OleDbDataReader
         Dim myCommand As OleDbCommand = New OleDbCommand()
+        Dim myTrans As OleDbTransaction = Nothing
 
         ' Val returns 0 for blank, "0" or text that does not start with a digit, and 0 compares
-        ' equal to Nothing, so all of these count as not entered.
-        If Val(Me.txtBranch.Text) = Nothing Then
+        ' equal to Nothing, so all of these count as not entered. So does text that is not a whole
+        ' Integer, such as "1 2" or a number too large, which CInt below could not convert.
+        If Val(Me.txtBranch.Text) = Nothing OrElse Not Integer.TryParse(Me.txtBranch.Text, Nothing) Then
             MessageBox.Show("Enter the branch number then try again!", "Update Error", _
               MessageBoxButtons.OK, MessageBoxIcon.Error)
             Me.txtBranch.Focus()
@@ -82,12 +84,13 @@ Public Class frmBchC
         MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2) <> DialogResult.Yes Then _
             Exit Sub
 
-        ' Each UPDATE commits on its own. If one throws, the tables before it already hold the new
-        ' number, the rest keep the old one, and the dialog stays open.
+        ' The UPDATEs run in one transaction. If one throws, it is rolled back, every table keeps
+        ' the old number, and the dialog stays open.
         Try 'to change branch number
+            myTrans = clsBch.dbCon.BeginTransaction()
             ' Every statement maps the number shown in txtOldBranch to the number in txtBranch. A
             ' table with no rows for the old branch is left untouched.
-            myCommand = New OleDbCommand() With {.Connection = clsBch.dbCon,
+            myCommand = New OleDbCommand() With {.Connection = clsBch.dbCon, .Transaction = myTrans,
                 .CommandText = "UPDATE Expenses" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)}
@@ -95,7 +98,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE Assets" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -103,7 +106,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE Income" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -111,7 +114,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE Employees" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -119,7 +122,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE empETP" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -127,7 +130,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE Payroll" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -135,7 +138,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE payothers" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -143,7 +146,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE BasHist" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -151,7 +154,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE BasSet" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -159,7 +162,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE BSheet" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -167,7 +170,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE bsAsset" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -175,7 +178,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE bsItems" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -183,7 +186,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE PLItems" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -191,7 +194,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE PLState" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -199,7 +202,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE FinStock" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -207,7 +210,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE FuelRec" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -215,7 +218,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE InvCredits" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -223,7 +226,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE Invoice" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -231,7 +234,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE Journals" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -239,7 +242,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE ProdDmg" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -247,7 +250,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE ProdLocation" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -255,7 +258,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE ProdTrans" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -263,7 +266,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             ' ProdTrans holds a second branch column, bchID2, which gets the same renumbering as
             ' bchID.
             myCommand.CommandText = "UPDATE ProdTrans" & _
@@ -273,7 +276,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE rcJobBill" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -281,7 +284,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE rcJobInv" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -289,7 +292,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE rcJobPay" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -297,7 +300,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE rcJobTrans" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -305,7 +308,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE supBills" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -313,7 +316,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE supCredits" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -321,7 +324,7 @@ Public Class frmBchC
             'Clean up
             myCommand.Dispose()
 
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             myCommand.CommandText = "UPDATE tSheet" & _
                     " SET bchID = " & CInt(Me.txtBranch.Text) & _
                     " WHERE bchID = " & CInt(Me.txtOldBranch.Text)
@@ -330,7 +333,7 @@ Public Class frmBchC
             myCommand.Dispose()
 
             'Company
-            myCommand.Connection = clsBch.dbCon
+            myCommand.Connection = clsBch.dbCon : myCommand.Transaction = myTrans
             ' There is no WHERE clause, so every row in Company receives the new number. This runs
             ' last, after all the per-table updates have succeeded.
             myCommand.CommandText = "UPDATE Company" & _
@@ -338,6 +341,7 @@ Public Class frmBchC
             myCommand.ExecuteNonQuery()
             'Clean up
             myCommand.Dispose()
+            myTrans.Commit()
 
             MessageBox.Show("Successfully changed", "Successful", _
             MessageBoxButtons.OK, MessageBoxIcon.Information)
@@ -347,6 +351,7 @@ Public Class frmBchC
             Me.Close()
 
         Catch ex As Exception
+            If myTrans IsNot Nothing Then myTrans.Rollback()
             MessageBox.Show(ex.Message, "Error", _
                 MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try

@@ -24,10 +24,12 @@ Public Class frmBchSec
     Private Sub btnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
         Dim Reader As OleDb.OleDbDataReader
         Dim dbCommand As OleDb.OleDbCommand
+        Dim dbTrans As OleDb.OleDbTransaction = Nothing
 
         ' Val gives 0 for an empty, blank or non-numeric entry, and 0 compares equal to Nothing,
-        ' so "", "  " and "0" all stop here.
-        If Val(txtBranch.Text) = Nothing Then
+        ' so "", "  " and "0" all stop here, and so does text that is not a whole Integer, such as
+        ' "1 2" or a number too large, which CInt below could not convert.
+        If Val(txtBranch.Text) = Nothing OrElse Not Integer.TryParse(txtBranch.Text, Nothing) Then
             MessageBox.Show("Enter the branch number then try again!", "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1, 0, False) : txtBranch.Focus()
             Exit Sub
         End If
@@ -54,67 +56,68 @@ Public Class frmBchSec
 
         ' No is the default button, so pressing Enter does not start the change.
         If MessageBox.Show("Are you sure you want to change the current branch number?", "Continue?", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
-            ' Each UPDATE commits on its own; if one throws, the tables before it already hold the
-            ' new number and the rest keep the old one.
+            ' The UPDATEs run in one transaction; if one throws, it is rolled back and every table
+            ' keeps the old number.
             Try
-                dbCommand = New OleDb.OleDbCommand With {.Connection = dbCon}
+                dbTrans = dbCon.BeginTransaction()
+                dbCommand = New OleDb.OleDbCommand With {.Connection = dbCon, .Transaction = dbTrans}
                 ' Only rows carrying the old number move; rows of other branches are left alone. A
                 ' new table with a bchID column needs its own statement in this list.
                 dbCommand.CommandText = "UPDATE Expenses SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE Assets SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE Assets SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE Income SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE Income SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE Employees SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE Employees SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE empETP SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE empETP SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE Payroll SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE Payroll SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE payothers SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE payothers SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE BasHist SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE BasHist SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE BasSet SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE BasSet SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE BSheet SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE BSheet SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE bsAsset SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE bsAsset SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE bsItems SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE bsItems SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE PLItems SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE PLItems SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE PLState SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE PLState SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE FinStock SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE FinStock SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE FuelRec SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE FuelRec SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE InvCredits SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE InvCredits SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE Invoice SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE Invoice SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE Journals SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE Journals SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
                 dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE rcJobBill SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE rcJobBill SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE rcJobInv SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE rcJobInv SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE rcJobPay SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE rcJobPay SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE rcJobTrans SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE rcJobTrans SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE supBills SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE supBills SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE supCredits SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE supCredits SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE tSheet SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
+                dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE tSheet SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 ' Company has no WHERE clause, so every Company row takes the new number.
-                dbCommand.ExecuteNonQuery() : dbCommand.Dispose() : dbCommand.Connection = dbCon : dbCommand.CommandText = "UPDATE Company SET bchID = " & CInt(txtBranch.Text)
-                dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
+                dbCommand.ExecuteNonQuery() : dbCommand.Dispose() : dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE Company SET bchID = " & CInt(txtBranch.Text)
+                dbCommand.ExecuteNonQuery() : dbCommand.Dispose() : dbTrans.Commit()
 
                 ' boIsChgd is set only after every UPDATE has run without an exception.
                 MessageBox.Show("Branch number has been changed successfully", "Successful", MessageBoxButtons.OK, MessageBoxIcon.Information) : boIsChgd = True 'continue changes
@@ -122,6 +125,7 @@ Public Class frmBchSec
 
             Catch ex As Exception
                 ' On failure the form stays open and boIsChgd is left as it was.
+                If dbTrans IsNot Nothing Then dbTrans.Rollback()
                 MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1, 0, False)
             End Try
         End If

@@ -7,6 +7,8 @@ Namespace Global.System.Data.OleDb
 
     Public Class OleDbConnection
         Friend ReadOnly SqlCon As SqliteConnection
+        ''' <summary>The transaction begun and not yet ended; each command must carry it.</summary>
+        Friend Pending As OleDbTransaction
 
         Public Sub New(ByVal connectionString As String)
             Dim csb As New Common.DbConnectionStringBuilder With {.ConnectionString = connectionString}
@@ -30,19 +32,48 @@ Namespace Global.System.Data.OleDb
         Public Sub Dispose()
             SqlCon.Dispose()
         End Sub
+
+        Public Function BeginTransaction() As OleDbTransaction
+            Pending = New OleDbTransaction(Me, SqlCon.BeginTransaction())
+            Return Pending
+        End Function
+    End Class
+
+    Public Class OleDbTransaction
+        Private ReadOnly con As OleDbConnection
+        Private ReadOnly sqlTrans As SqliteTransaction
+
+        Friend Sub New(ByVal connection As OleDbConnection, ByVal trans As SqliteTransaction)
+            con = connection
+            sqlTrans = trans
+        End Sub
+
+        Public Sub Commit()
+            sqlTrans.Commit()
+            con.Pending = Nothing
+        End Sub
+
+        Public Sub Rollback()
+            sqlTrans.Rollback()
+            con.Pending = Nothing
+        End Sub
     End Class
 
     ''' <summary>
-    ''' Keeps its text, connection and parameters after Dispose, as the real provider does: the
-    ''' forms set them again on a disposed command. ? parameters bind in the order they are added.
+    ''' Drops its text, connection, transaction and parameters on Dispose, as the real provider
+    ''' does, so the forms set them again on a disposed command. As there, a command runs only
+    ''' with its connection's pending transaction, if any. ? parameters bind in the order they are
+    ''' added.
     ''' </summary>
     Public Class OleDbCommand
         Public Property CommandText As String
         Public Property CommandType As CommandType
         Public Property Connection As OleDbConnection
+        Public Property Transaction As OleDbTransaction
         Public ReadOnly Property Parameters As New OleDbParameterCollection
 
         Private Function NewSqlCommand() As SqliteCommand
+            If Transaction IsNot Connection.Pending Then Throw New InvalidOperationException("The command's transaction is not the connection's pending transaction.")
             Dim sqlCmd As New SqliteCommand(CommandText, Connection.SqlCon)
             For Each value In Parameters.Values
                 sqlCmd.Parameters.Add(New SqliteParameter With {.Value = value})
@@ -61,6 +92,7 @@ Namespace Global.System.Data.OleDb
         End Function
 
         Public Sub Dispose()
+            CommandText = Nothing : Connection = Nothing : Transaction = Nothing : Parameters.Clear()
         End Sub
     End Class
 
