@@ -190,7 +190,7 @@ Public Class LicenceTests
 
         Assert.Equal("Alan Bell|30/06/2028|Current|1,Beth Cole|31/03/2026|Expired|5,Fay Gold|01/01/2027|" & strFay & ",Gus Hill|01/01/2027|Not Found|5", strShown)
         Dim strAfter() As String = Saved(strFile)
-        Assert.Equal("1|True|" & Format(Today, "dd/MM/yyyy") & "|" & Format(#6/30/2028#, "dd/MMM/yyyy"), strAfter(0))
+        Assert.Equal("1|True|" & Format(Today, "dd/MMM/yyyy") & "|" & Format(#6/30/2028#, "dd/MMM/yyyy"), strAfter(0))
         Assert.Equal(strBefore.Skip(1).Take(6), strAfter.Skip(1).Take(6))
         Dim strToken() As String = strAfter(7).Split("|"c)
         Assert.Equal(32, strToken(0).Length)

@@ -378,7 +378,7 @@ Public Class frmLicChk
                                             objCommand.Parameters.Clear()
                                             ' The check date is written to the guard record only
                                             ' when the register reports "Current".
-                                            objCommand.Parameters.AddWithValue("?", Format(Today.Date, "dd/MM/yyyy"))
+                                            objCommand.Parameters.AddWithValue("?", Format(Today.Date, "dd/MMM/yyyy"))
                                             objCommand.Parameters.AddWithValue("?", CStr(dgItems.Rows(intCounter).Cells(2).Value))
                                             objCommand.ExecuteNonQuery()
                                             objCommand.Dispose()
@@ -498,7 +498,7 @@ Public Class frmLicChk
                                             objCommand.Connection = clsLcCk.dbCon
                                             objCommand.CommandText = "UPDATE Employees SET isSLChkd = True , SLchkDate = ? WHERE EmployeeID = ?"
                                             objCommand.Parameters.Clear()
-                                            objCommand.Parameters.AddWithValue("?", Format(Today.Date, "dd/MM/yyyy"))
+                                            objCommand.Parameters.AddWithValue("?", Format(Today.Date, "dd/MMM/yyyy"))
                                             objCommand.Parameters.AddWithValue("?", CStr(dgItems.Rows(intCounter).Cells(2).Value))
                                             objCommand.ExecuteNonQuery()
                                             objCommand.Dispose()
@@ -654,11 +654,13 @@ Public Class frmLicChk
         Catch WebEx As WebException
             If WebEx.Response IsNot Nothing Then
                 strResMsg = WebEx.Message
+                WebEx.Response.Close()
             Else
                 strResMsg = "Error"
             End If
         Catch Ex As Exception
             strResMsg = Ex.Message
+            If dataStream IsNot Nothing Then dataStream.Close()
         End Try
         Return respData
     End Function
@@ -695,6 +697,7 @@ Public Class frmLicChk
         Catch WebEx As WebException
             If WebEx.Response IsNot Nothing Then
                 strResMsg = WebEx.Message
+                WebEx.Response.Close()
             Else
                 strResMsg = "Error"
             End If
@@ -735,6 +738,7 @@ Public Class frmLicChk
         Catch WebEx As WebException
             If WebEx.Response IsNot Nothing Then
                 strResMsg = WebEx.Message
+                WebEx.Response.Close()
             Else
                 strResMsg = "Error"
             End If
