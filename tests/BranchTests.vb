@@ -58,11 +58,11 @@ Public Class BranchTests
         Dim boChanged As Boolean = True
         Dim typed As New List(Of Boolean)
         Drive(Sub() boChanged = clsClntBch.clsBch.ChgBranch(ConStr(strFile), 1, boSec),
-              entry("0"), Answer("Update Error", "OK"),
+              Entry("0"), Answer("Update Error", "OK"),
               Entry("1 2"), Answer("Update Error", "OK"),
-              entry("1"), Answer("Update Error", "OK"),
-              entry("2"), Answer("Update Error", "OK"),
-              entry("5"), Answer("Continue?", "No"),
+              Entry("1"), Answer("Update Error", "OK"),
+              Entry("2"), Answer("Update Error", "OK"),
+              Entry("5"), Answer("Continue?", "No"),
               Entry("5"), Answer("Continue?", "Yes"), Answer("Error", "OK"),
               OnWindow(strCaption, Sub(f)
                                        For Each c In "a7 "
