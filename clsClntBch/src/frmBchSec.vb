@@ -30,13 +30,13 @@ Public Class frmBchSec
         ' so "", "  " and "0" all stop here, and so does text that is not a whole Integer, such as
         ' "1 2" or a number too large, which CInt below could not convert.
         If Val(txtBranch.Text) = Nothing OrElse Not Integer.TryParse(txtBranch.Text, Nothing) Then
-            MessageBox.Show("Enter the branch number then try again!", "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1, 0, False) : txtBranch.Focus()
+            MessageBox.Show("Enter the branch number then try again!", "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Hand) : txtBranch.Focus()
             Exit Sub
         End If
         ' Compared as numbers, so "1" typed against "001" shown by the 000 mask counts as
         ' unchanged.
         If Val(txtBranch.Text) = Val(txtOldBranch.Text) Then
-            MessageBox.Show("Enter new branch number then try again!", "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1, 0, False) : txtBranch.Focus()
+            MessageBox.Show("Enter new branch number then try again!", "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Hand) : txtBranch.Focus()
             Exit Sub
         End If
 
@@ -49,7 +49,7 @@ Public Class frmBchSec
         ' handler.
         While Reader.Read
             dbCommand.Dispose() : Reader.Close()
-            MessageBox.Show("The branch number has been used for another branch, try again", "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1, 0, False) : txtBranch.Focus()
+            MessageBox.Show("The branch number has been used for another branch, try again", "Update Error", MessageBoxButtons.OK, MessageBoxIcon.Hand) : txtBranch.Focus()
             Exit Sub
         End While
         dbCommand.Dispose() : Reader.Close() : dbCommand = Nothing : Reader = Nothing
@@ -101,7 +101,6 @@ Public Class frmBchSec
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
                 dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE Journals SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
-                dbCommand.Dispose()
                 dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE rcJobBill SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
                 dbCommand.ExecuteNonQuery() : dbCommand.Dispose()
                 dbCommand.Connection = dbCon : dbCommand.Transaction = dbTrans : dbCommand.CommandText = "UPDATE rcJobInv SET bchID = " & CInt(txtBranch.Text) & " WHERE bchID = " & CInt(txtOldBranch.Text)
@@ -126,7 +125,7 @@ Public Class frmBchSec
             Catch ex As Exception
                 ' On failure the form stays open and boIsChgd is left as it was.
                 If dbTrans IsNot Nothing Then dbTrans.Rollback()
-                MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1, 0, False)
+                MessageBox.Show(ex.Message, "Error", MessageBoxButtons.OK, MessageBoxIcon.Hand)
             End Try
         End If
     End Sub
