@@ -479,12 +479,12 @@ Public Class frmLicChk
                         strFromServer = System.Text.Encoding.UTF8.GetString(bytRes)
                         'Process the returned results in here
                         Dim oRes As New JavaScriptSerializer
-                        Dim recLic As New clsSecLic.rootLic
+                        Dim recLic As clsSecLic.rootLic
                         recLic = oRes.Deserialize(Of clsSecLic.rootLic)(strFromServer)
-                        For Each incID As clsSecLic.mainLic In recLic.licencedetails
+                        For Each licDetail As clsSecLic.mainLic In recLic.licencedetails
                             ' Each returned licence must have an enddate that CDate can parse;
                             ' otherwise the Catch below ends the whole batch.
-                            dgTemp.Rows.Add(incID.licenseename.ToString, incID.licencenumber.ToString, Format(CDate(incID.enddate), "dd/MM/yyyy"), incID.currentstatus.ToString)
+                            dgTemp.Rows.Add(licDetail.licenseename.ToString, licDetail.licencenumber.ToString, Format(CDate(licDetail.enddate), "dd/MM/yyyy"), licDetail.currentstatus.ToString)
                         Next
 
                         For intCounter = 0 To dgItems.RowCount - 1
